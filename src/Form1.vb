@@ -25,7 +25,7 @@ Public Class Form1
     ''' Token buffer shared by every parse, used from index 1. Label lines read up to index 26, so a
     ''' caller must take what it needs before the next parse overwrites it.
     ''' </summary>
-    Private local_arg(30) As String
+    Private local_arg(32) As String
     Private local_argn As Integer
     Private trd As Thread
     ''' <summary>
@@ -115,9 +115,8 @@ Public Class Form1
         End If
         Dim new_font As Font = New Font(dgvfont, dgvfontsize, fn)
         DataGridView1.DefaultCellStyle.Font = new_font
-        ' CInt rounds, so a 778 pixel grid with ColWidth 100 gives 8 columns here. The integer
-        ' division used on resize gives 7.
-        column_count = CInt(DataGridView1.Width / ColWidth)
+        ' Integer division, as on resize: a 778 pixel grid with ColWidth 100 gives 7 columns.
+        column_count = DataGridView1.Width \ ColWidth
 
         If Command().Length > 0 Then Logg("Command$=" & Command())
 
