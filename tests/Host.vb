@@ -1,0 +1,154 @@
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs Form1 as the program does: made through My.Forms on one thread that runs its message loop,
+''' so its timers tick and Module1's calls to Form1 reach it. A test acts on it there through Ui.
+''' </summary>
+Public Class FormHost
+    Implements IDisposable
+    Public Form As Form1
+    Private ReadOnly loopThread As Thread
+
+    Public Sub New()
+        Dim shown As New ManualResetEventSlim()
+        loopThread = New Thread(Sub()
+                                    Form = NNMonitor.My.MyProject.Forms.Form1
+                                    AddHandler Form.Shown, Sub() shown.Set()
+                                    Application.Run(Form)
+                                End Sub)
+        loopThread.IsBackground = True
+        loopThread.SetApartmentState(ApartmentState.STA)
+        loopThread.Start()
+        Assert.True(shown.Wait(30000), "Form1 did not open")
+    End Sub
+
+    Public Function Ui(Of T)(f As Func(Of T)) As T
+        Dim r As IAsyncResult = Form.BeginInvoke(f)
+        Assert.True(r.AsyncWaitHandle.WaitOne(60000), "Form1 did not answer (a message box left open?)")
+        Return DirectCast(Form.EndInvoke(r), T)
+    End Function
+
+    Public Sub Ui(a As Action)
+        Ui(Function()
+               a()
+               Return True
+           End Function)
+    End Sub
+
+    ''' <summary>Waits for a condition read on the form's thread, while the form runs.</summary>
+    Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
+        Dim deadline As Date = Date.Now.AddSeconds(seconds)
+        Do
+            If Ui(condition) Then Return True
+            Thread.Sleep(100)
+        Loop While Date.Now < deadline
+        Return False
+    End Function
+
+    Public Function Cell(row As Integer, col As Integer) As DataGridViewCell
+        Return Ui(Function() Form.DataGridView1.Rows(row).Cells(col))
+    End Function
+
+    Public Function CellColour(row As Integer, col As Integer) As Color
+        Return Ui(Function() Form.DataGridView1.Rows(row).Cells(col).Style.BackColor)
+    End Function
+
+    Public Function Log() As String
+        Return Ui(Function() String.Join(vbLf, Form.LoggLst.Items.Cast(Of String)))
+    End Function
+
+    ''' <summary>A private field of Form1, such as its node dictionaries.</summary>
+    Public Function Field(Of T)(name As String) As T
+        Return DirectCast(GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), T)
+    End Function
+
+    ''' <summary>A private method of Form1, such as an event handler, called on the form's thread.</summary>
+    Public Function Private_(name As String, ParamArray args() As Object) As Object
+        Return Ui(Function() GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, args))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Form.IsDisposed Then Form.BeginInvoke(New Action(AddressOf Form.Close))
+        loopThread.Join(30000)
+    End Sub
+End Class
+
+''' <summary>
+''' A test host that does not answer until Up: 10.200.0.2 in a network namespace of its own, behind
+''' a veth pair whose outer end is 10.200.0.1. Needs root and iproute2.
+''' </summary>
+Public Class NamespaceHost
+    Implements IDisposable
+    Public Const Address As String = "10.200.0.2"
+
+    Public Sub New()
+        Sh("ip netns del nnmontest 2>/dev/null; ip netns add nnmontest && ip link add nnm0 type veth peer name nnm1 && " &
+           "ip link set nnm1 netns nnmontest && ip addr add 10.200.0.1/24 dev nnm0 && ip link set nnm0 up")
+    End Sub
+
+    Public Sub Up()
+        Sh("ip netns exec nnmontest sh -c 'ip addr add 10.200.0.2/24 dev nnm1 && ip link set nnm1 up && ip link set lo up'")
+    End Sub
+
+    Public Sub Down()
+        Sh("ip netns exec nnmontest ip link set nnm1 down")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sh("ip netns del nnmontest")
+    End Sub
+End Class
+
+Public Module Helpers
+    Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
+    Public ReadOnly Example As String = Path.Combine(Root, "example.ndg")
+
+    Public Sub Sh(command As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("/bin/sh", "-c """ & command & """") With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+    End Sub
+
+    ''' <summary>A label line laid out as the editor writes it: token 5 the text, 13 the object
+    ''' number, 14 the label type, 26 the control bits.</summary>
+    Public Function Label(text As String, objectNo As Integer, kind As String, Optional bits As String = "0") As String
+        Return "label 100 100 8 " & text & " Arial 8 0 black=0 ! ! ! " & objectNo & " " & kind & " 80 center 0 0 1 ! ! ! ! ! ! " & bits
+    End Function
+
+    Public Function WriteDiagram(ParamArray lines() As String) As String
+        Dim f As String = Path.GetTempFileName()
+        File.WriteAllLines(f, lines)
+        Return f
+    End Function
+
+    Public Sub Setting(name As String, value As String)
+        SaveSetting("nnmon", "User Preferences", name, value)
+    End Sub
+
+    ''' <summary>Settings for a quick run: every tick pings, one retry each way, short timeouts, no
+    ''' file to reopen, no log file, no mail.</summary>
+    Public Sub QuickSettings()
+        For Each kv In {({"FastPingInterval", "1000"}), ({"PingInterval", "1000"}), ({"DownRetries", "1"}), ({"UpRetries", "1"}),
+                        ({"Timeout", "500"}), ({"File", ""}), ({"LogFile", ""}), ({"ToEmail", ""}), ({"Width", "800"}),
+                        ({"Height", "600"}), ({"GridColWidth", "100"}), ({"GridRowHeight", "50"})}
+            Setting(kv(0), kv(1))
+        Next
+    End Sub
+
+    ''' <summary>Starts NNMonitor.exe under Mono with these arguments, as the README's start command does.</summary>
+    Public Function StartProgram(arguments As String) As Process
+        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NNMonitor.exe")
+        Return Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & arguments) With {.UseShellExecute = False})
+    End Function
+
+    Public Function WaitForText(file As String, text As String, Optional seconds As Integer = 30) As Boolean
+        Dim deadline As Date = Date.Now.AddSeconds(seconds)
+        Do
+            If IO.File.Exists(file) AndAlso IO.File.ReadAllText(file).Contains(text) Then Return True
+            Thread.Sleep(200)
+        Loop While Date.Now < deadline
+        Return False
+    End Function
+End Module
