@@ -1096,14 +1096,15 @@ Public Class Form1
                 ' if Network Notepad handle is invalid or has changed then reset all node responses to force an update
                 ' to Network Notepad of current state
                 If node_concurrent_dictionary_keys IsNot Nothing Then
-                    ' Every node goes back to unknown with both retry counters at their limits.
-                    ' The next result for each is then a confirmed initial state and is sent to
-                    ' the new handle.
+                    ' Every monitored node goes back to unknown with both retry counters at their
+                    ' limits. The next result for each is then a confirmed initial state and is
+                    ' sent to the new handle. A not-monitored node is never pinged, so it keeps
+                    ' 997 and is sent its delete again.
                     For Each ip_address As String In node_concurrent_dictionary_keys
                         n = node_concurrent_dictionary(ip_address)
                         p = ping_concurrent_dictionary(ip_address)
                         n.ackstate = -1
-                        p.newstate = -1
+                        If p.newstate <> 997 Then p.newstate = -1
                         p.down_retry_counter = downretries
                         p.up_retry_counter = upretries
                         n.last_confirmed_state = -1
