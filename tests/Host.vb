@@ -10,12 +10,22 @@ Public Class FormHost
     Implements IDisposable
     Public Form As Form1
     Private ReadOnly loopThread As Thread
+    ' Work for the form's thread, taken by a timer there, so that it also runs under a modal dialog.
+    Private ReadOnly work As New Concurrent.ConcurrentQueue(Of Action)
 
     Public Sub New()
         Dim shown As New ManualResetEventSlim()
         loopThread = New Thread(Sub()
                                     Form = NNMonitor.My.MyProject.Forms.Form1
                                     AddHandler Form.Shown, Sub() shown.Set()
+                                    Dim pump As New System.Windows.Forms.Timer With {.Interval = 50}
+                                    AddHandler pump.Tick, Sub()
+                                                              Dim a As Action = Nothing
+                                                              While work.TryDequeue(a)
+                                                                  a()
+                                                              End While
+                                                          End Sub
+                                    pump.Start()
                                     Application.Run(Form)
                                 End Sub)
         loopThread.IsBackground = True
@@ -25,9 +35,21 @@ Public Class FormHost
     End Sub
 
     Public Function Ui(Of T)(f As Func(Of T)) As T
-        Dim r As IAsyncResult = Form.BeginInvoke(f)
-        Assert.True(r.AsyncWaitHandle.WaitOne(60000), "Form1 did not answer (a message box left open?)")
-        Return DirectCast(Form.EndInvoke(r), T)
+        If Thread.CurrentThread Is loopThread Then Return f()
+        Dim result As T, failure As Exception = Nothing
+        Dim done As New ManualResetEventSlim()
+        work.Enqueue(Sub()
+                         Try
+                             result = f()
+                         Catch ex As Exception
+                             failure = ex
+                         Finally
+                             done.Set()
+                         End Try
+                     End Sub)
+        Assert.True(done.Wait(60000), "Form1 did not answer (a message box left open?)")
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+        Return result
     End Function
 
     Public Sub Ui(a As Action)
@@ -39,12 +61,7 @@ Public Class FormHost
 
     ''' <summary>Waits for a condition read on the form's thread, while the form runs.</summary>
     Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
-        Dim deadline As Date = Date.Now.AddSeconds(seconds)
-        Do
-            If Ui(condition) Then Return True
-            Thread.Sleep(100)
-        Loop While Date.Now < deadline
-        Return False
+        Return Helpers.WaitFor(Function() Ui(condition), seconds)
     End Function
 
     Public Function Cell(row As Integer, col As Integer) As DataGridViewCell
@@ -69,8 +86,62 @@ Public Class FormHost
         Return Ui(Function() GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, args))
     End Function
 
+    ''' <summary>Clicks without waiting, for a click that opens a modal dialog.</summary>
+    Public Sub ClickLater(item As Object)
+        Ui(Sub()
+               Dim once As New System.Windows.Forms.Timer With {.Interval = 1}
+               AddHandler once.Tick, Sub()
+                                         once.Stop()
+                                         If TypeOf item Is Control Then ShowTab(DirectCast(item, Control))
+                                         item.PerformClick()
+                                     End Sub
+               once.Start()
+           End Sub)
+    End Sub
+
+    ''' <summary>Brings forward the tab page that holds a control, so that it can be clicked.</summary>
+    Public Sub ShowTab(c As Control)
+        While c IsNot Nothing
+            If TypeOf c Is TabPage Then DirectCast(c.Parent, TabControl).SelectedTab = DirectCast(c, TabPage)
+            c = c.Parent
+        End While
+    End Sub
+
+    ''' <summary>Clicks a button of a dialog, on its tab page.</summary>
+    Public Sub Press(button As Button)
+        Ui(Sub()
+               ShowTab(button)
+               button.PerformClick()
+           End Sub)
+    End Sub
+
+    ''' <summary>Waits for an open form of this type, such as SetupFrm or a message box.</summary>
+    Public Function OpenForm(typeName As String) As Form
+        Dim found As Form = Nothing
+        Assert.True(WaitFor(Function()
+                                found = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = typeName AndAlso f.Visible)
+                                Return found IsNot Nothing
+                            End Function), typeName & " did not open")
+        Return found
+    End Function
+
+    ''' <summary>Closes the message box that is open and returns its text.</summary>
+    Public Function MessageBoxText() As String
+        Dim box As Form = OpenForm("MessageBoxForm")
+        Dim text As String = CStr(box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+        Ui(Sub() box.Close())
+        Return text
+    End Function
+
+    ''' <summary>Sends a string to Form1 as the editor does, through the X server.</summary>
+    Public Sub FromEditor(text As String)
+        Using p As Process = Process.Start(New ProcessStartInfo(Netpad, "send " & Ui(Function() Form.Handle.ToString) & " """ & text & """") With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Form.IsDisposed Then Form.BeginInvoke(New Action(AddressOf Form.Close))
+        If Not Form.IsDisposed Then work.Enqueue(AddressOf Form.Close)
         loopThread.Join(30000)
     End Sub
 End Class
@@ -101,9 +172,47 @@ Public Class NamespaceHost
     End Sub
 End Class
 
+''' <summary>The editor stand-in started with no arguments: it prints its handle, then each string it receives.</summary>
+Public Class EditorListener
+    Implements IDisposable
+    Private ReadOnly editor As Process
+    Private ReadOnly received As New List(Of String)
+    Public ReadOnly Handle As String
+
+    Public Sub New()
+        editor = Process.Start(New ProcessStartInfo(Netpad) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler editor.OutputDataReceived, Sub(s, e)
+                                                  If e.Data IsNot Nothing Then SyncLock received : received.Add(e.Data) : End SyncLock
+                                              End Sub
+        editor.BeginOutputReadLine()
+        Assert.True(WaitFor(Function() Lines().Length > 0), "the editor stand-in printed no handle")
+        Handle = Lines()(0)
+    End Sub
+
+    Public Function Lines() As String()
+        SyncLock received
+            Return received.ToArray()
+        End SyncLock
+    End Function
+
+    Public Function WaitForLine(line As String) As Boolean
+        Assert.True(WaitFor(Function() Lines().Contains(line)), line & " not among: " & String.Join(" | ", Lines()))
+        Return True
+    End Function
+
+    Public Function Ended() As Boolean
+        Return editor.WaitForExit(5000)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not editor.HasExited Then editor.Kill()
+    End Sub
+End Class
+
 Public Module Helpers
     Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
     Public ReadOnly Example As String = Path.Combine(Root, "example.ndg")
+    Public ReadOnly Netpad As String = Path.Combine(Root, "stubs", "netpad")
 
     Public Sub Sh(command As String)
         Using p As Process = Process.Start(New ProcessStartInfo("/bin/sh", "-c """ & command & """") With {.UseShellExecute = False})
@@ -143,12 +252,16 @@ Public Module Helpers
         Return Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & arguments) With {.UseShellExecute = False})
     End Function
 
-    Public Function WaitForText(file As String, text As String, Optional seconds As Integer = 30) As Boolean
+    Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
         Dim deadline As Date = Date.Now.AddSeconds(seconds)
         Do
-            If IO.File.Exists(file) AndAlso IO.File.ReadAllText(file).Contains(text) Then Return True
-            Thread.Sleep(200)
+            If condition() Then Return True
+            Thread.Sleep(100)
         Loop While Date.Now < deadline
         Return False
+    End Function
+
+    Public Function WaitForText(file As String, text As String, Optional seconds As Integer = 30) As Boolean
+        Return WaitFor(Function() IO.File.Exists(file) AndAlso IO.File.ReadAllText(file).Contains(text), seconds)
     End Function
 End Module
