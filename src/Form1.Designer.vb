@@ -305,6 +305,7 @@ Partial Class Form1
         '
         'EmailLimitTimer
         '
+        Me.EmailLimitTimer.Enabled = True
         Me.EmailLimitTimer.Interval = 60000
         '
         'FlashTimer
