@@ -160,7 +160,7 @@ Public Class NamespaceHost
     End Sub
 
     Public Sub Up()
-        Sh("ip netns exec nnmontest sh -c 'ip addr add 10.200.0.2/24 dev nnm1 && ip link set nnm1 up && ip link set lo up'")
+        Sh("ip netns exec nnmontest sh -c 'ip addr replace 10.200.0.2/24 dev nnm1 && ip link set nnm1 up && ip link set lo up'")
     End Sub
 
     Public Sub Down()
@@ -209,6 +209,50 @@ Public Class EditorListener
     End Sub
 End Class
 
+''' <summary>
+''' The SMTP server launcher in stubs/ (Debian's aiosmtpd) on a free port, and NNMonitor's e-mail
+''' settings pointed at it.
+''' </summary>
+Public Class SmtpServer
+    Implements IDisposable
+    Public ReadOnly Port As Integer
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Port = DirectCast(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        server = Process.Start(New ProcessStartInfo("/usr/bin/python3", String.Join(" ", Path.Combine(Root, "stubs", "smtpd.py"), Port, "nnmon", "secret", folder)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Assert.StartsWith("listening", server.StandardOutput.ReadLine())
+        For Each kv In {({"EmailServer", "127.0.0.1"}), ({"EmailPort", CStr(Port)}), ({"EmailUsername", "nnmon"}), ({"EmailPassword", "secret"}),
+                        ({"SecureSocketOptions", "0"}), ({"ToEmail", "ops@example.test"}), ({"FromEmail", "nnmon@example.test"})}
+            Setting(kv(0), kv(1))
+        Next
+    End Sub
+
+    ''' <summary>Each message received, oldest first, as its text.</summary>
+    Public Function Messages() As String()
+        Dim inbox As String = Path.Combine(folder, "new")
+        If Not Directory.Exists(inbox) Then Return {}
+        Return New DirectoryInfo(inbox).GetFiles().OrderBy(Function(f) f.LastWriteTimeUtc).Select(Function(f) File.ReadAllText(f.FullName)).ToArray()
+    End Function
+
+    Public Function WaitForSubject(subject As String) As String
+        Dim found As String = Nothing
+        Assert.True(WaitFor(Function()
+                                found = Messages().LastOrDefault(Function(m) m.Contains("Subject: " & subject & vbCrLf) OrElse m.Contains("Subject: " & subject & vbLf))
+                                Return found IsNot Nothing
+                            End Function), "no mail """ & subject & """ among " & Messages().Length)
+        Return found
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Kill()
+    End Sub
+End Class
+
 Public Module Helpers
     Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
     Public ReadOnly Example As String = Path.Combine(Root, "example.ndg")
@@ -241,9 +285,12 @@ Public Module Helpers
     Public Sub QuickSettings()
         For Each kv In {({"FastPingInterval", "1000"}), ({"PingInterval", "1000"}), ({"DownRetries", "1"}), ({"UpRetries", "1"}),
                         ({"Timeout", "500"}), ({"File", ""}), ({"LogFile", ""}), ({"ToEmail", ""}), ({"Width", "800"}),
-                        ({"Height", "600"}), ({"GridColWidth", "100"}), ({"GridRowHeight", "50"})}
+                        ({"Height", "600"}), ({"GridColWidth", "100"}), ({"GridRowHeight", "50"}), ({"NotifyExecutable", ""}),
+                        ({"MaxEmails", "10"}), ({"MaxEmailTimePeriod", "60"}), ({"DownWav", "Down.wav"}), ({"UpWav", "Up.wav"}),
+                        ({"ShowIP", "True"}), ({"ShowNames", "True"}), ({"ShowReply", "True"})}
             Setting(kv(0), kv(1))
         Next
+        SaveSetting("netpadpro", "User Preferences", "SoundOn", "True")
     End Sub
 
     ''' <summary>Starts NNMonitor.exe under Mono with these arguments, as the README's start command does.</summary>
