@@ -92,27 +92,19 @@ Public Class FormHost
                Dim once As New System.Windows.Forms.Timer With {.Interval = 1}
                AddHandler once.Tick, Sub()
                                          once.Stop()
-                                         If TypeOf item Is Control Then ShowTab(DirectCast(item, Control))
-                                         item.PerformClick()
+                                         If TypeOf item Is Button Then Click(DirectCast(item, Button)) Else item.PerformClick()
                                      End Sub
                once.Start()
            End Sub)
     End Sub
 
-    ''' <summary>Brings forward the tab page that holds a control, so that it can be clicked.</summary>
-    Public Sub ShowTab(c As Control)
-        While c IsNot Nothing
-            If TypeOf c Is TabPage Then DirectCast(c.Parent, TabControl).SelectedTab = DirectCast(c, TabPage)
-            c = c.Parent
-        End While
+    ''' <summary>Clicks a button of a dialog, as the mouse does, wherever it is on the dialog.</summary>
+    Public Sub Press(button As Button)
+        Ui(Sub() Click(button))
     End Sub
 
-    ''' <summary>Clicks a button of a dialog, on its tab page.</summary>
-    Public Sub Press(button As Button)
-        Ui(Sub()
-               ShowTab(button)
-               button.PerformClick()
-           End Sub)
+    Private Sub Click(button As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
     End Sub
 
     ''' <summary>Waits for an open form of this type, such as SetupFrm or a message box.</summary>
