@@ -119,11 +119,17 @@ Public Class FormHost
 
     ''' <summary>Closes the message box that is open and returns its text.</summary>
     Public Function MessageBoxText() As String
-        Dim box As Form = OpenForm("MessageBoxForm")
+        Dim box As Form = Nothing
+        Assert.True(WaitFor(Function()
+                                box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Visible AndAlso Not closedBoxes.Contains(f))
+                                Return box IsNot Nothing
+                            End Function), "no message box")
+        closedBoxes.Add(box)
         Dim text As String = CStr(box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
         Ui(Sub() box.Close())
         Return text
     End Function
+    Private ReadOnly closedBoxes As New HashSet(Of Form)
 
     ''' <summary>Sends a string to Form1 as the editor does, through the X server.</summary>
     Public Sub FromEditor(text As String)
