@@ -131,11 +131,15 @@ Public Class FormHost
     End Function
     Private ReadOnly closedBoxes As New HashSet(Of Form)
 
-    ''' <summary>Sends a string to Form1 as the editor does, through the X server.</summary>
+    ''' <summary>Hands a string to Form1 as the editor's messages reach it: one message 1024 a
+    ''' character to WndProc, then a 0.</summary>
     Public Sub FromEditor(text As String)
-        Using p As Process = Process.Start(New ProcessStartInfo(Netpad, "send " & Ui(Function() Form.Handle.ToString) & " """ & text & """") With {.UseShellExecute = False})
-            p.WaitForExit()
-        End Using
+        Ui(Sub()
+               Dim wndProc As MethodInfo = GetType(Form1).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+               For Each ch As Char In text & Chr(0)
+                   wndProc.Invoke(Form, {Message.Create(Form.Handle, 1024, IntPtr.Zero, New IntPtr(Asc(ch)))})
+               Next
+           End Sub)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
