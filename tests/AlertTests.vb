@@ -2,8 +2,6 @@ Imports System.Collections.Concurrent
 
 ''' <summary>E-mail, the e-mail limit, the external notifier, sounds and the errors window.</summary>
 Public Class AlertTests
-    ' The WINMM stand-in reads WINMM_LOG from the process's native environment.
-    Private Declare Function setenv Lib "libc" (name As String, value As String, overwrite As Integer) As Integer
     Private Shared ReadOnly Reply As Net.NetworkInformation.PingReply = New Net.NetworkInformation.Ping().Send("127.0.0.1")
 
     ''' <summary>Gives a node a confirmed change, up after down or down after up, as PingThread

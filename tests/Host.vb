@@ -256,6 +256,10 @@ Public Class SmtpServer
 End Class
 
 Public Module Helpers
+    ' The stand-ins read WINMM_LOG and BROWSER_LOG from the native environment, which Mono's
+    ' Environment.SetEnvironmentVariable does not change.
+    Public Declare Function setenv Lib "libc" (name As String, value As String, overwrite As Integer) As Integer
+
     Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
     Public ReadOnly Example As String = Path.Combine(Root, "example.ndg")
     Public ReadOnly Netpad As String = Path.Combine(Root, "stubs", "netpad")

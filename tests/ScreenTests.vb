@@ -4,7 +4,6 @@ Imports System.Collections.Concurrent
 Public Class ScreenTests
     ' FormatTopLines ends each line with AppendLine
     Private Shared ReadOnly NL As String = Environment.NewLine
-    Private Declare Function setenv Lib "libc" (name As String, value As String, overwrite As Integer) As Integer
 
     Private Function OpenSetup(host As FormHost) As SetupFrm
         host.ClickLater(host.Form.SetupToolStripMenuItem)
