@@ -356,6 +356,7 @@ Public Class Form1
                                     p.newstate = -1
                                     p.reply_address = "!"
                                 End If
+                                p.resolved_address = ip_address ' shown until the first ping resolves it
                                 ping_concurrent_dictionary(ip_address) = p
                             End If
                         End If
@@ -1530,6 +1531,7 @@ Public Class Form1
                         ' cell flash clear state
                         DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.White
                     End If
+                    DataGridView1.InvalidateCell(col, row) ' Mono repaints no cell for a colour change alone
 
                 End If
                 ' Written back for every node, flashing or not.

@@ -66,7 +66,7 @@ Public Class DiagramTests
             Assert.True(host.WaitFor(Function() host.Form.DataGridView1.Rows(0).Cells(1).Style.BackColor = Color.SpringGreen))
             Assert.Equal(Color.SpringGreen, host.CellColour(0, 0))
             Assert.Equal(Color.DarkGray, host.CellColour(0, 2))
-            Assert.EndsWith("Not Monitored", CStr(host.Cell(0, 2).Value))
+            Assert.Equal("Spare" & Environment.NewLine & "127.0.0.3" & Environment.NewLine & "Not Monitored", CStr(host.Cell(0, 2).Value))
             Assert.Contains("Node Loopback One (Reply from 127.0.0.1) initial state is Up.", host.Log())
             host.Ui(Sub() host.Form.RunToolStripButton1.PerformClick())
             Assert.False(host.Ui(Function() host.Form.PingTimer.Enabled))

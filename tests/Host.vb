@@ -293,7 +293,7 @@ Public Module Helpers
                         ({"Timeout", "500"}), ({"File", ""}), ({"LogFile", ""}), ({"ToEmail", ""}), ({"Width", "800"}),
                         ({"Height", "600"}), ({"GridColWidth", "100"}), ({"GridRowHeight", "50"}), ({"NotifyExecutable", ""}),
                         ({"MaxEmails", "10"}), ({"MaxEmailTimePeriod", "60"}), ({"DownWav", "Down.wav"}), ({"UpWav", "Up.wav"}),
-                        ({"ShowIP", "True"}), ({"ShowNames", "True"}), ({"ShowReply", "True"})}
+                        ({"ShowIP", "True"}), ({"ShowNames", "True"}), ({"ShowReply", "True"}), ({"FlashTime", "20"})}
             Setting(kv(0), kv(1))
         Next
         SaveSetting("netpadpro", "User Preferences", "SoundOn", "True")

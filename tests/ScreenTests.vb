@@ -114,6 +114,30 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub ACellThatComesUpFlashesWhiteAndGreenAndEndsGreenAfterStop()
+        QuickSettings()
+        Setting("FlashTime", "3")
+        Dim diagram As String = WriteDiagram("version 10.2", Label(NamespaceHost.Address, 1, "ip"), Label("Far", 1, "object"))
+        Using ns As New NamespaceHost(), host As New FormHost()
+            host.Ui(Sub() host.Form.ReadDiagram(diagram))
+            host.Ui(Sub() host.Form.RunToolStripButton1.PerformClick())
+            Assert.True(host.WaitFor(Function() host.Form.DataGridView1.Rows(0).Cells(0).Style.BackColor = Color.Red))
+            ns.Up()
+            Assert.True(host.WaitFor(Function() host.Log().Contains("changed state to Up.")))
+            ' Stop: no status pass sets the cell's text any more, so only FlashTimer repaints it
+            host.Ui(Sub() host.Form.RunToolStripButton1.PerformClick())
+            Dim painted As New List(Of Color)
+            host.Ui(Sub() AddHandler host.Form.DataGridView1.CellPainting, Sub(s, e)
+                                                                              If e.RowIndex = 0 AndAlso e.ColumnIndex = 0 Then painted.Add(e.CellStyle.BackColor)
+                                                                          End Sub)
+            Thread.Sleep(4000)
+            Dim colours As Color() = host.Ui(Function() painted.ToArray())
+            Assert.Contains(Color.White, colours)
+            Assert.Equal(Color.SpringGreen, colours.Last())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FormatTopLinesFollowsItsThreeSwitches()
         QuickSettings()
         Using host As New FormHost()
