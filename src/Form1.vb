@@ -1162,7 +1162,7 @@ Public Class Form1
             ' any file of that name. the_date moves to today even if the move fails.
             If rolloverlogfile Then
                 rolloverlogfile = False
-                Dim ff As String = IO.Path.GetDirectoryName(Module1.logfile) & "\" & Path.GetFileNameWithoutExtension(logfile) & "-" & the_date.Replace("/", "-") & IO.Path.GetExtension(logfile)
+                Dim ff As String = IO.Path.Combine(IO.Path.GetDirectoryName(Module1.logfile), Path.GetFileNameWithoutExtension(logfile) & "-" & the_date.Replace("/", "-") & IO.Path.GetExtension(logfile))
                 the_date = CStr(Date.Today)         ' roll over to new day
                 Try ' rollover old logile
                     My.Computer.FileSystem.MoveFile(logfile, ff, True)

@@ -197,10 +197,10 @@ Public Class SetupFrm
     End Sub
 
     ''' <summary>
-    ''' Allowed range is 0 to 10000 ms. An empty box reads as 0 and is accepted.
+    ''' Allowed range is 1 to 10000 ms (StatusTimer's interval). An empty box reads as 0 and is rejected.
     ''' </summary>
     Function ValidateTimeoutTxt() As Boolean
-        If Val(TimeoutTxt.Text) > 10000 Or Val(TimeoutTxt.Text) < 0 Then
+        If Val(TimeoutTxt.Text) > 10000 Or Val(TimeoutTxt.Text) < 1 Then
             Return False
         Else
             Return True

@@ -52,7 +52,7 @@ Public Class ScreenTests
                            (setup.FastIntervalTxt, AddressOf setup.ValidateFastIntervalTxt, "1000", "300000", "999", "300001"),
                            (setup.DownRetriesTxt, AddressOf setup.ValidateDownRetriesTxt, "0", "10", "-1", "11"),
                            (setup.UpRetriesTxt, AddressOf setup.ValidateUpRetriesTxt, "0", "10", "-1", "11"),
-                           (setup.TimeoutTxt, AddressOf setup.ValidateTimeoutTxt, "0", "10000", "-1", "10001"),
+                           (setup.TimeoutTxt, AddressOf setup.ValidateTimeoutTxt, "1", "10000", "0", "10001"),
                            (setup.MaxEmailsTxt, AddressOf setup.ValidateMaxEmailsTxt, "0", "10000000", "-1", "10000001"),
                            (setup.EmailLimitMinutesTxt, AddressOf setup.ValidateEmailLimitMinutesTxt, "0", "65535", "-1", "65536"),
                            (setup.EmailAddrTxt, AddressOf setup.ValidateEmailAddrTxt, "", "a@b", "ab", "ab")}
@@ -78,9 +78,12 @@ Public Class ScreenTests
             Assert.EndsWith("first line", host.Log())
             ' the day changes: PingTimer_Tick flags it, the next line moves the old file aside
             Dim yesterday As String = CStr(Date.Today.AddDays(-1))
-            GetType(Form1).GetField("the_date", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host.Form, yesterday)
-            host.Private_("PingTimer_Tick", Nothing, EventArgs.Empty)
-            host.Ui(Sub() host.Form.Logg("next day"))
+            Dim newDay = Sub(line As String)
+                             GetType(Form1).GetField("the_date", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host.Form, yesterday)
+                             host.Private_("PingTimer_Tick", Nothing, EventArgs.Empty)
+                             host.Ui(Sub() host.Form.Logg(line))
+                         End Sub
+            newDay("next day")
             Dim old As String = Path.Combine(folder, "nnmon-" & yesterday.Replace("/", "-") & ".log")
             Assert.EndsWith("first line", File.ReadAllLines(old).Last())
             Assert.Single(File.ReadAllLines(log))
@@ -88,6 +91,17 @@ Public Class ScreenTests
             File.Delete(log)
             host.ClickLater(host.Form.LogFileToolStripButton)
             Assert.Equal("Log File does not exist.", host.MessageBoxText())
+            ' a log named without a folder rolls over beside itself, in the current folder
+            Dim current As String = Directory.GetCurrentDirectory()
+            Try
+                Directory.SetCurrentDirectory(folder)
+                Module1.logfile = "bare.log"
+                host.Ui(Sub() host.Form.Logg("bare first"))
+                newDay("bare next day")
+                Assert.EndsWith("bare first", File.ReadAllLines(Path.Combine(folder, "bare-" & yesterday.Replace("/", "-") & ".log")).Last())
+            Finally
+                Directory.SetCurrentDirectory(current)
+            End Try
         End Using
     End Sub
 
