@@ -25,7 +25,9 @@ Public Class ScreenTests
                         setup.EmailAddrTxt.Text = "ops@example.test"
                     End Sub)
             host.Press(setup.OKBtn)
-            Assert.Equal({2000, 700}, host.Ui(Function() {host.Form.PingTimer.Interval, host.Form.StatusTimer.Interval}))
+            ' The menu item sets PingTimer once ShowDialog has returned, after OK.
+            Assert.True(host.WaitFor(Function() host.Form.PingTimer.Interval = 2000), "PingTimer.Interval not set after OK")
+            Assert.Equal(700, host.Ui(Function() host.Form.StatusTimer.Interval))
             Assert.Equal("ops@example.test", Module1.emailaddr)
             setup = OpenSetup(host)
             host.Ui(Sub() setup.FastIntervalTxt.Text = "3000")
