@@ -247,10 +247,11 @@ trap:
                 cmd.StartInfo.CreateNoWindow = True
                 cmd.Start()
 
-                ' Output is read before WaitForExit so the child cannot block on a full output
-                ' pipe while this waits.
+                ' Errors are read alongside the output, both before WaitForExit, so the child
+                ' cannot block on a full pipe while this waits.
+                Dim error_task = cmd.StandardError.ReadToEndAsync()
                 Dim output As String = cmd.StandardOutput.ReadToEnd()
-                Dim error_ As String = cmd.StandardError.ReadToEnd()
+                Dim error_ As String = error_task.Result
 
                 cmd.WaitForExit()
 

@@ -136,6 +136,13 @@ Public Class AlertTests
             Assert.Contains(" Node Far""s (127.0.0.21) changed state to Down, Request Timed Out.", log)
             Assert.Contains("ops@example.test nnmon@example.test 127.0.0.1 1", log)
             Assert.Equal(0, host.Ui(Function() NNMonitor.My.MyProject.Forms.AsyncMsgFrm.AsyncMsgLst.Items.Count))
+            ' a notifier that writes more errors than a pipe holds before its output
+            Dim noisy As String = Path.GetTempFileName()
+            File.WriteAllText(noisy, "yes | head -c 100000 >&2; echo ""sent $1""")
+            Module1.notify_executable = "/bin/sh"
+            Module1.notify_argument = noisy & " $subject"
+            Assert.Equal(0, host.Ui(Function() Module1.SendEmail("Loud", "b", "ops@example.test", "nnmon@example.test", "127.0.0.1", 1, "", "", 0)))
+            Assert.Contains("sent Loud", host.Log())
         End Using
     End Sub
 
