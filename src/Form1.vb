@@ -116,7 +116,7 @@ Public Class Form1
         Dim new_font As Font = New Font(dgvfont, dgvfontsize, fn)
         DataGridView1.DefaultCellStyle.Font = new_font
         ' Integer division, as on resize: a 778 pixel grid with ColWidth 100 gives 7 columns.
-        column_count = DataGridView1.Width \ ColWidth
+        column_count = Math.Max(1, DataGridView1.Width \ ColWidth)
 
         If Command().Length > 0 Then Logg("Command$=" & Command())
 
@@ -192,9 +192,10 @@ Public Class Form1
         DataGridView1.CurrentCell = Nothing
     End Sub
     Private Sub Form1_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
-        ' Integer division truncates: 778 \ 100 gives 7 columns. InitTable builds a new table that
-        ' holds no values or colours, so RedrawTable refills it from the stored results.
-        column_count = DataGridView1.Width \ ColWidth
+        ' Integer division truncates: 778 \ 100 gives 7 columns, and a grid narrower than one
+        ' column still gets one. InitTable builds a new table that holds no values or colours, so
+        ' RedrawTable refills it from the stored results.
+        column_count = Math.Max(1, DataGridView1.Width \ ColWidth)
         InitTable()
         RedrawTable()
     End Sub
@@ -203,7 +204,7 @@ Public Class Form1
         ' maximised before.
         If WindowState = FormWindowState.Maximized Then
             was_max_flag = True
-            column_count = DataGridView1.Width \ ColWidth
+            column_count = Math.Max(1, DataGridView1.Width \ ColWidth)
             InitTable()
             RedrawTable()
         End If
@@ -211,7 +212,7 @@ Public Class Form1
         If WindowState = FormWindowState.Normal Then
             If was_max_flag Then
                 was_max_flag = False
-                column_count = DataGridView1.Width \ ColWidth
+                column_count = Math.Max(1, DataGridView1.Width \ ColWidth)
                 InitTable()
                 RedrawTable()
             End If

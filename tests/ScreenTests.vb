@@ -191,6 +191,13 @@ Public Class ScreenTests
             host.Ui(Sub() host.Form.DataGridView1.Rows(0).Height = 60)
             host.Ui(Sub() host.Form.DataGridView1.Refresh())
             Assert.Equal({120, 60}, host.Ui(Function() {host.Form.DataGridView1.Columns(1).Width, host.Form.DataGridView1.Rows(1).Height}))
+            ' narrower than one column: one column, a row a node
+            Assert.True(host.WaitFor(Function()
+                                         host.Form.Width = 90
+                                         Return host.Form.DataGridView1.Width < 120
+                                     End Function))
+            host.Private_("Form1_ResizeEnd", Nothing, EventArgs.Empty)
+            Assert.Equal({1, 3}, host.Ui(Function() {host.Form.DataGridView1.ColumnCount, host.Form.DataGridView1.RowCount}))
         End Using
         Assert.Equal({"120", "60"}, {GetSetting("nnmon", "User Preferences", "GridColWidth"), GetSetting("nnmon", "User Preferences", "GridRowHeight")})
     End Sub
