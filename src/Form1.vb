@@ -254,8 +254,9 @@ Public Class Form1
     ''' </summary>
     Public Sub ReadDiagram(ByVal f As String)
         ' Two passes over the file. The first makes node, poll and ping records for each "ip"
-        ' label. The second copies names from "object" labels onto nodes with the same object
-        ' number and page. A node with no matching label keeps the name "!".
+        ' label, in place of those of any diagram read before. The second copies names from
+        ' "object" labels onto nodes with the same object number and page. A node with no matching
+        ' label keeps the name "!".
         Dim page As Integer = 0
         ' FileStream throws if the file is missing. Form1_Load checks File.Exists before calling.
         Dim fs As New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.Read)
@@ -263,6 +264,9 @@ Public Class Form1
         Dim s, ip_address As String
         Dim index As Integer
         node_count = 0
+        node_concurrent_dictionary.Clear()
+        ping_concurrent_dictionary.Clear()
+        polling_dictionary.Clear()
 
         Dim n As NodeInfo
         Dim p As ping_struct

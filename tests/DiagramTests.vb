@@ -111,11 +111,10 @@ Public Class DiagramTests
         Dim old As String = WriteDiagram(Label("127.0.0.9", 1, "ip", "1"))
         Using host As New FormHost()
             host.Ui(Sub() host.Form.ReadDiagram(paged))
-            host.Ui(Sub() host.Form.ReadDiagram(old))
             Dim nodes = host.Field(Of ConcurrentDictionary(Of String, Form1.NodeInfo))("node_concurrent_dictionary")
             Dim pings = host.Field(Of ConcurrentDictionary(Of String, Form1.ping_struct))("ping_concurrent_dictionary")
             ' the "/" cut, "!" and ";" skipped, and a 30-token label line read whole
-            Assert.Equal({"127.0.0.5", "127.0.0.6", "127.0.0.7", "127.0.0.8", "127.0.0.9"}, nodes.Keys.OrderBy(Function(k) k))
+            Assert.Equal({"127.0.0.5", "127.0.0.6", "127.0.0.7", "127.0.0.8"}, nodes.Keys.OrderBy(Function(k) k))
             ' a repeated address keeps its first record, named by object number and page
             Assert.Equal(1, nodes("127.0.0.5").object_number)
             Assert.Equal("First Page", nodes("127.0.0.5").name)
@@ -124,6 +123,10 @@ Public Class DiagramTests
             ' control bit 1: not monitored, but only from version 10.2
             Assert.Equal(997, nodes("127.0.0.6").ackstate)
             Assert.Equal(997, pings("127.0.0.6").newstate)
+            ' another diagram opened takes the place of the first
+            host.Ui(Sub() host.Form.ReadDiagram(old))
+            Assert.Equal({"127.0.0.9"}, nodes.Keys)
+            Assert.Equal({"127.0.0.9"}, pings.Keys)
             Assert.Equal(0, nodes("127.0.0.9").node_control_bits)
             Assert.Equal(-1, pings("127.0.0.9").newstate)
         End Using
