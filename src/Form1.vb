@@ -585,8 +585,8 @@ Public Class Form1
         Catch
         End Try
 
-        ' If Send throws, a previous 0 becomes 999. Any other earlier newstate is kept, and reply
-        ' still holds the previous reply.
+        ' If Send throws, a previous 0 or -1 becomes 999. Any other earlier newstate is kept, and
+        ' reply still holds the previous reply.
         Try
             ' newstate is the IPStatus value: 0 for Success, 11010 for TimedOut. reply is kept for
             ' the RoundtripTime shown in the grid.
@@ -600,7 +600,7 @@ Public Class Form1
 
         Catch ex As Exception ' invalid address
             ' if I cancel the program using Network Notepad it calls sendrmessage and if the responder is busy it returns an error
-            If p.newstate = 0 Then p.newstate = 999
+            If p.newstate = 0 Or p.newstate = -1 Then p.newstate = 999
         End Try
         ' Each success raises up_retry_counter and lowers down_retry_counter by one, and each
         ' failure does the reverse, both within 0 to the limit. With limit 3 and up_retry_counter

@@ -151,7 +151,7 @@ Public Class DiagramTests
         QuickSettings()
         Setting("UpRetries", "3")
         Setting("DownRetries", "3")
-        Dim diagram As String = WriteDiagram(Label("127.0.0.1", 1, "ip"), Label(NamespaceHost.Address, 2, "ip"))
+        Dim diagram As String = WriteDiagram(Label("127.0.0.1", 1, "ip"), Label(NamespaceHost.Address, 2, "ip"), Label("nosuchhost.invalid", 3, "ip"))
         Using ns As New NamespaceHost(), host As New FormHost()
             host.Ui(Sub() host.Form.ReadDiagram(diagram))
             Dim pings = host.Field(Of ConcurrentDictionary(Of String, Form1.ping_struct))("ping_concurrent_dictionary")
@@ -186,6 +186,9 @@ Public Class DiagramTests
             Assert.Equal({1, 0}, {p.down_retry_counter, p.up_retry_counter})
             Assert.True(p.transitioning)
             Assert.Equal("!", p.reply_address)
+            ' a name that does not resolve fails its first ping as a timeout
+            host.Form.PingThread("nosuchhost.invalid")
+            Assert.Equal(999, pings("nosuchhost.invalid").newstate)
         End Using
     End Sub
 End Class
