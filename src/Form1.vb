@@ -29,8 +29,8 @@ Public Class Form1
     Private local_argn As Integer
     Private trd As Thread
     ''' <summary>
-    ''' PingThread replaces data and pingbuffer before each send, so the payload carries that node's
-    ''' sequence number.
+    ''' PingThread builds its own data and pingbuffer for each send, so a payload carries that
+    ''' node's sequence number even when several nodes are pinged at once.
     ''' </summary>
     Private data As String = "Network Notepad Ping Packet 1234"
     Private pingbuffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
@@ -566,8 +566,8 @@ Public Class Form1
         ' Reset before the ping. It stays "!" unless this ping succeeds.
         p.reply_address = "!"
         p.seq += 1
-        data = "Network Notepad Ping Packet " & p.seq.ToString
-        pingbuffer = System.Text.Encoding.ASCII.GetBytes(data)
+        Dim data As String = "Network Notepad Ping Packet " & p.seq.ToString
+        Dim pingbuffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
 
         ' make sure we use the ip4 address instead of resolving with potential ip6 address
         ipaddr = key
