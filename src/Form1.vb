@@ -602,6 +602,7 @@ Public Class Form1
             ' if I cancel the program using Network Notepad it calls sendrmessage and if the responder is busy it returns an error
             If p.newstate = 0 Or p.newstate = -1 Then p.newstate = 999
         End Try
+        ping.Dispose()
         ' Each success raises up_retry_counter and lowers down_retry_counter by one, and each
         ' failure does the reverse, both within 0 to the limit. With limit 3 and up_retry_counter
         ' at 0, four replies in a row are needed: the first three raise it to 1, 2 and 3 and are
