@@ -233,6 +233,8 @@ trap:
                 Module1.AsyncMsgbox("SendEmail() error: " & ex.ToString())
                 SendEmail = 99
                 Exit Function
+            Finally
+                client.Dispose()
             End Try
         Else
             Try
