@@ -32,7 +32,7 @@ Module Module1
     Public sound_enabled As Boolean = True
 
     Private Declare Function sndPlaySound Lib "WINMM.DLL" Alias "sndPlaySoundA" ( _
-            ByVal lpszSoundName As String, ByVal uFlags As Long) As Long
+            ByVal lpszSoundName As String, ByVal uFlags As Integer) As Integer
     Const SND_SYNC = 0
     Const SND_ASYNC = 1
     Const SND_NODEFAULT = 2

@@ -4,7 +4,7 @@
 #include <stdio.h>
 #include <stdlib.h>
 
-long sndPlaySoundA(const char *name, long flags)
+int sndPlaySoundA(const char *name, unsigned int flags)
 {
     const char *log = getenv("WINMM_LOG");
     FILE *f = log ? fopen(log, "a") : stderr;
