@@ -256,6 +256,7 @@ trap:
                 Dim error_ As String = error_task.Result
 
                 cmd.WaitForExit()
+                cmd.Dispose()
 
                 If (Module1.notify_log) Then
                     If (Len(output) > 0) Then Form1.Logg(output)
