@@ -1598,6 +1598,9 @@ Public Class Form1
                             If Not node_concurrent_dictionary.ContainsKey(ip_address) Then
                                 ' A new address gets fresh records with fast polling.
                                 ' new_nodes_flag makes the next status pass add grid rows.
+                                node_status = New NodeInfo
+                                ping_status = New ping_struct
+                                poll_status = New poll_struct
                                 If version >= 10.2 Then
                                     node_status.node_control_bits = Val(local_arg(26))
                                 Else
