@@ -273,8 +273,10 @@ trap:
     Private Function ArgEscape(ByVal value As String) As String
         '... keep embedded quotes from splitting the notifier's arguments
         If value Is Nothing Then Return value
-        ' A quote becomes \" so the notifier receives it as part of one argument.
-        Return value.Replace("""", "\""")
+        ' A quote becomes \", and backslashes before a quote or at the end are doubled, so the
+        ' notifier receives the value whole, as part of one argument.
+        value = System.Text.RegularExpressions.Regex.Replace(value, "(\\+)\z", "$1$1")
+        Return System.Text.RegularExpressions.Regex.Replace(value, "(\\*)""", "$1$1\""")
     End Function
 
     Sub AsyncMsgbox(ByVal message As String, Optional ByVal startposition As FormStartPosition = FormStartPosition.CenterScreen, Optional ByVal topmost As Boolean = True)
