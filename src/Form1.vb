@@ -385,25 +385,28 @@ Public Class Form1
         fs = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.Read)
         sr = New StreamReader(fs)
         Dim x As String
-        Do Until sr.EndOfStream = True
-            s = Trim(sr.ReadLine)
-            Select Case LCase(SingleArgExtract(s, " ", 1))
-                Case "object"
-                Case "label" ' Label 365 278 20pt MS Sans Serif object "AP2" 180 center black=0 ! ! ! 0 0 1
-                    LocalArgExtract(s, " ", local_arg, local_argn)
-                    If LCase(local_arg(14)) = "object" Then
-                        x = QuoteStrip(local_arg(5))
-                        If Len(x) > 0 And x <> "!" Then
-                            ' CInt throws on a non-numeric object number. The first pass uses Val,
-                            ' which gives 0 instead.
-                            AddNameToNodeConcurrentDictionary(x, CInt(local_arg(13)), page)
+        Try
+            Do Until sr.EndOfStream = True
+                s = Trim(sr.ReadLine)
+                Select Case LCase(SingleArgExtract(s, " ", 1))
+                    Case "object"
+                    Case "label" ' Label 365 278 20pt MS Sans Serif object "AP2" 180 center black=0 ! ! ! 0 0 1
+                        LocalArgExtract(s, " ", local_arg, local_argn)
+                        If LCase(local_arg(14)) = "object" Then
+                            x = QuoteStrip(local_arg(5))
+                            If Len(x) > 0 And x <> "!" Then
+                                ' CInt throws on a non-numeric object number. The first pass uses Val,
+                                ' which gives 0 instead.
+                                AddNameToNodeConcurrentDictionary(x, CInt(local_arg(13)), page)
+                            End If
                         End If
-                    End If
-                Case "page"
-                    page += 1
-            End Select
-        Loop
-        sr.Close()
+                    Case "page"
+                        page += 1
+                End Select
+            Loop
+        Finally
+            sr.Close()
+        End Try
         ' Remembers the file for the next start that has no file: argument.
         SaveSetting("nnmon", "User Preferences", "File", file_name)
         ' Sizes the grid for the new node count and fills each node cell with blank lines until
@@ -1690,23 +1693,26 @@ Public Class Form1
         fs = New FileStream(file_name, FileMode.Open, FileAccess.Read, FileShare.Read)
         sr = New StreamReader(fs)
         Dim x As String
-        Do Until sr.EndOfStream = True
-            s = Trim(sr.ReadLine)
-            Select Case LCase(SingleArgExtract(s, " ", 1))
-                Case "object"
-                Case "label" ' Label 365 278 20pt MS Sans Serif object "AP2" 180 center black=0 ! ! ! 0 0 1
-                    LocalArgExtract(s, " ", local_arg, local_argn)
-                    If LCase(local_arg(14)) = "object" Then
-                        x = QuoteStrip(local_arg(5))
-                        If Len(x) > 0 And x <> "!" Then
-                            AddNameToNodeConcurrentDictionary(x, CInt(local_arg(13)), page)
+        Try
+            Do Until sr.EndOfStream = True
+                s = Trim(sr.ReadLine)
+                Select Case LCase(SingleArgExtract(s, " ", 1))
+                    Case "object"
+                    Case "label" ' Label 365 278 20pt MS Sans Serif object "AP2" 180 center black=0 ! ! ! 0 0 1
+                        LocalArgExtract(s, " ", local_arg, local_argn)
+                        If LCase(local_arg(14)) = "object" Then
+                            x = QuoteStrip(local_arg(5))
+                            If Len(x) > 0 And x <> "!" Then
+                                AddNameToNodeConcurrentDictionary(x, CInt(local_arg(13)), page)
+                            End If
                         End If
-                    End If
-                Case "page"
-                    page += 1
-            End Select
-        Loop
-        sr.Close()
+                    Case "page"
+                        page += 1
+                End Select
+            Loop
+        Finally
+            sr.Close()
+        End Try
         Logg("File Read OK")
         ' Both timers start here whatever state they were in before the refresh.
         PingTimer.Enabled = True
