@@ -706,8 +706,7 @@ Public Class Form1
         ' The wait below ends when WMReceive stores the handle from the editor's hello.
         NNHwnd = 0  ' wait for helllo response from Network Notepad
         Dim IsRunning As Boolean
-        ' Polling pauses during the launch and resumes 2 s after the wait, only if it was running
-        ' before.
+        ' Polling pauses during the launch and resumes 2 s after it, only if it was running before.
         If PingTimer.Enabled Then
             IsRunning = True
             PingTimer.Enabled = False
@@ -716,20 +715,20 @@ Public Class Form1
 
         If IO.File.Exists(dotnetpad) Then
             Shell(dotnetpad & " " & AddQuotes(file_name) & " " & "Hwnd:" & Trim(Handle.ToString), AppWinStyle.NormalFocus, False)
+
+            ' Waits up to 200 x 100 ms = 20 s. DoEvents is needed because the hello arrives through
+            ' WndProc on this same thread.
+            Do
+                Application.DoEvents()
+                Thread.Sleep(100)
+                j += 1
+            Loop Until NNHwnd <> 0 Or j = 200
+
+            If j >= 200 Then
+                MsgBox("Timeout waiting for hello message from Network Notepad. Have you installed Network Notepad Professional Edition version 1.3.44 or higher?")
+            End If
         Else
             MsgBox("Cannot find Network Notepad (" & dotnetpad & "). Check Setup.")
-        End If
-
-        ' Waits up to 200 x 100 ms = 20 s. DoEvents is needed because the hello arrives through
-        ' WndProc on this same thread.
-        Do
-            Application.DoEvents()
-            Thread.Sleep(100)
-            j += 1
-        Loop Until NNHwnd <> 0 Or j = 200
-
-        If j >= 200 Then
-            MsgBox("Timeout waiting for hello message from Network Notepad. Have you installed Network Notepad Professional Edition version 1.3.44 or higher?")
         End If
 
         If IsRunning Then

@@ -18,7 +18,6 @@ Public Class LinkTests
         Using host As New FormHost()
             host.ClickLater(host.Form.NNToolStripButton)
             Assert.Equal("Cannot find Network Notepad (/nowhere/netpad). Check Setup.", host.MessageBoxText())
-            Assert.StartsWith("Timeout waiting for hello message", host.MessageBoxText())
             Module1.dotnetpad = EditorScript(output)
             host.Ui(Sub() host.Form.NNToolStripButton.PerformClick())
             Assert.False(host.Ui(Function() host.Form.NNToolStripButton.Enabled))
