@@ -1561,6 +1561,7 @@ Public Class Form1
         Dim poll_status As poll_struct
         Dim s, ip_address As String
         Dim index As Integer
+        Dim IsRunning As Boolean = PingTimer.Enabled
         PingTimer.Enabled = False ' Mutex pinginterval might be larger than user refresh interval, so the pingtimer could trigger before refresh is complete
         StatusTimer.Enabled = False
         Dim version As Double
@@ -1713,8 +1714,9 @@ Public Class Form1
             sr.Close()
         End Try
         Logg("File Read OK")
-        ' Both timers start here whatever state they were in before the refresh.
-        PingTimer.Enabled = True
+        ' Polling starts again only if it was running before the refresh. The status pass runs
+        ' either way, to show the refreshed diagram.
+        PingTimer.Enabled = IsRunning
         StatusTimer.Enabled = True
     End Sub
     ''' <summary>
