@@ -1377,7 +1377,7 @@ Public Class Form1
                         DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.SpringGreen
                         DataGridView1.Rows(row).Cells(col).Value = FormatTopLines(n.name, p.resolved_address, key) & p.reply.RoundtripTime.ToString & " ms" & vbCrLf
                     Else
-                        DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Orange ' transition state up
+                        DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Yellow ' transition state up
                         DataGridView1.Rows(row).Cells(col).Value = FormatTopLines(n.name, p.resolved_address, key) & p.reply.RoundtripTime.ToString & " ms" & vbCrLf
                         n.flash_counter = 1 ' enable flashing
                         node_concurrent_dictionary(key) = n
@@ -1390,7 +1390,7 @@ Public Class Form1
                         DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Red
                         DataGridView1.Rows(row).Cells(col).Value = FormatTopLines(n.name, p.resolved_address, key) & LookupState(p.newstate)
                     Else
-                        DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Yellow ' transition state down
+                        DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Orange ' transition state down
                         DataGridView1.Rows(row).Cells(col).Value = FormatTopLines(n.name, p.resolved_address, key) & LookupState(p.newstate)
                         n.flash_counter = 1 ' enable flashing
                         node_concurrent_dictionary(key) = n
@@ -1532,7 +1532,7 @@ Public Class Form1
                             If p.down_retry_counter >= p.down_retries Then
                                 DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Red
                             Else
-                                DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Yellow
+                                DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Orange
                             End If
                         End If
                     Else
