@@ -134,12 +134,10 @@ Public Class Form1
                 NNToolStripButton.Enabled = False
                 Close_nn_on_exit = False
                 Logg("Received Network Notepad handle:" & NNHwnd.ToString)
-                Dim s As String = "hello " & Handle.ToString
-                SendWindowsMessage(s, NNHwnd)
+                SendWindowsMessage("hello " & Handle.ToString, NNHwnd)
                 ' Pending messages are pumped between the hello and the FlashTime sends.
                 Application.DoEvents()
-                s = "FlashTime " & flash_time.ToString
-                SendWindowsMessage(s, NNHwnd)
+                SendWindowsMessage("FlashTime " & flash_time.ToString, NNHwnd)
             End If
             If local_arg(i).ToLower.StartsWith("file:") Then
                 file_name = local_arg(i).Substring(5)
@@ -227,12 +225,10 @@ Public Class Form1
         RunToolStripButton1.ToolTipText = "Run"
         Label2.Text = "Stopped"
         If NNHwnd <> 0 Then
-            Dim s As String = "Clear"
-            SendWindowsMessage(s, NNHwnd)
+            SendWindowsMessage("Clear", NNHwnd)
             ' "end" goes only to an editor whose handle came from a hello message.
             If Close_nn_on_exit Then
-                s = "end"
-                SendWindowsMessage(s, NNHwnd)
+                SendWindowsMessage("end", NNHwnd)
             End If
         End If
         ' Window bounds are not stored while minimised or maximised.
@@ -549,8 +545,6 @@ Public Class Form1
         ' in between is replaced.
         Dim ping As New System.Net.NetworkInformation.Ping
         Dim ipaddr As String
-        Dim d As Date = Date.Now
-        Dim s As String = d.ToString
         Dim p As ping_struct
 
         ' prevent multiple thread execution, if it occurs on a node
@@ -798,9 +792,8 @@ Public Class Form1
                     DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.DarkGray
                     node_status.ackstate = 997
                     node_status.flash_counter = 0 ' disable flashing
-                    Dim s As String = "delete " & ip_address
                     ' A not-monitored node is sent a delete for its address on every pass.
-                    SendWindowsMessage(s, NNHwnd)
+                    SendWindowsMessage("delete " & ip_address, NNHwnd)
                 ElseIf newstate = 0 Then ' up
                     DataGridView1.Rows(row).Cells(col).Value = FormatTopLines(node_status.name, ping_status.resolved_address, ip_address) & ping_status.reply.RoundtripTime.ToString & " ms" & vbCrLf
                     ' The block below runs only when the result differs from what was last
@@ -813,12 +806,10 @@ Public Class Form1
                             ' the last confirmed state was down, otherwise transition down.
                             If node_status.ackstate <> 998 Then
                                 If node_status.last_confirmed_state = 1000 Then
-                                    Dim s As String = "N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_up.ToString & " " & node_status.node_control_bits
-                                    SendWindowsMessage(s, NNHwnd)
+                                    SendWindowsMessage("N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_up.ToString & " " & node_status.node_control_bits, NNHwnd)
                                     DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Yellow
                                 Else
-                                    Dim s As String = "N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_down.ToString & " " & node_status.node_control_bits
-                                    SendWindowsMessage(s, NNHwnd)
+                                    SendWindowsMessage("N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_down.ToString & " " & node_status.node_control_bits, NNHwnd)
                                     DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Orange
                                 End If
                             End If
@@ -884,8 +875,7 @@ Public Class Form1
                             ' Message format is "N <position> <address> <reply address> <state
                             ' code> <control bits>". The position is the 1-based place in the
                             ' sorted key set, so it changes when nodes are added or removed.
-                            Dim s As String = "N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & node_status_string & " " & node_status.node_control_bits
-                            SendWindowsMessage(s, NNHwnd)
+                            SendWindowsMessage("N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & node_status_string & " " & node_status.node_control_bits, NNHwnd)
                             If node_status.ackstate = -1 Then       ' log initial state instead of state change
                                 If (node_status.node_control_bits And 4) = 0 Then Logg("Node " & node_status.name & " (" & reply_text & ") " & "initial state is Up.")
                             End If
@@ -914,12 +904,10 @@ Public Class Form1
                                 If node_status.last_confirmed_state = 1000 Then
                                     ' send Network Notepad a transition up wav message
                                     ' 1000 = up, so if we last confirmed up, this must be an up transition
-                                    Dim s As String = "N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_up.ToString & " " & node_status.node_control_bits
-                                    SendWindowsMessage(s, NNHwnd)
+                                    SendWindowsMessage("N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_up.ToString & " " & node_status.node_control_bits, NNHwnd)
                                     DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Yellow
                                 Else
-                                    Dim s As String = "N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_down.ToString & " " & node_status.node_control_bits
-                                    SendWindowsMessage(s, NNHwnd)
+                                    SendWindowsMessage("N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & state_transition_down.ToString & " " & node_status.node_control_bits, NNHwnd)
                                     DataGridView1.Rows(row).Cells(col).Style.BackColor = Color.Orange
                                 End If
                             End If
@@ -982,8 +970,7 @@ Public Class Form1
                             ' code.
                             If (node_status.ackstate = 0) Or (node_status.ackstate = 998) Or (node_status.ackstate = -1) Or node_status.ackstate = 997 Then
                                 ' l to o transition or initial state or from up to regressing
-                                Dim s As String = "N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & node_status_string & " " & node_status.node_control_bits
-                                SendWindowsMessage(s, NNHwnd)
+                                SendWindowsMessage("N " & nodecount.ToString & " " & node_status.ip_address & " " & ping_status.reply_address & " " & node_status_string & " " & node_status.node_control_bits, NNHwnd)
                             End If
                             ' 1000 records a confirmed down.
                             node_status.last_confirmed_state = 1000
@@ -1099,8 +1086,7 @@ Public Class Form1
                 Close_nn_on_exit = True
                 NNToolStripButton.Enabled = False
                 Logg("Received Network Notepad handle:" & NNHwnd.ToString)
-                Dim s As String = "FlashTime " & flash_time.ToString
-                SendWindowsMessage(s, NNHwnd)
+                SendWindowsMessage("FlashTime " & flash_time.ToString, NNHwnd)
 
                 ' if Network Notepad handle is invalid or has changed then reset all node responses to force an update
                 ' to Network Notepad of current state
