@@ -483,7 +483,7 @@ Public Class Form1
                 pstruct = polling_dictionary(key)   ' get the polling structure
                 ' first check for fast polling
                 If pstruct.fast_poll Then
-                    pstruct.slow_poll_count = CInt((pinginterval / fastpinginterval))   'always poll if fast polling enabled
+                    pstruct.slow_poll_count = CInt(pinginterval / fastpinginterval)   'always poll if fast polling enabled
                 Else
                     pstruct.slow_poll_count += 1        ' increment slow poll counter
                 End If
@@ -776,7 +776,7 @@ Public Class Form1
                 ' The position comes from the sorted key order. With 7 columns the 15th node goes
                 ' to row 2, column 0.
                 row = CInt(Int((nodecount - 1) / column_count)) ' row and column of cell to be updated
-                col = CInt((nodecount - 1) Mod column_count)
+                col = (nodecount - 1) Mod column_count
                 ' reply_text names the node in log lines and e-mails.
                 If ping_status.reply_address <> "!" Then
                     reply_text = "Reply from " & ping_status.reply_address
@@ -1224,7 +1224,7 @@ Public Class Form1
         emailport = CInt(Val(GetSetting("nnmon", "User Preferences", "EmailPort", "")))
         emailusername = GetSetting("nnmon", "User Preferences", "EmailUsername", "")
         emailpassword = GetSetting("nnmon", "User Preferences", "EmailPassword", "")
-        socket_options = CInt(GetSetting("nnmon", "User Preferences", "SecureSocketOptions", CStr(1)))
+        socket_options = CInt(GetSetting("nnmon", "User Preferences", "SecureSocketOptions", "1"))
         max_emails = CInt(GetSetting("nnmon", "User Preferences", "MaxEmails", "10"))
         email_time_limit_period = CInt(GetSetting("nnmon", "User Preferences", "MaxEmailTimePeriod", "60"))
         DownWav = GetSetting("nnmon", "User Preferences", "DownWav", "Down.wav")
@@ -1331,7 +1331,7 @@ Public Class Form1
         Next
         For Each row As DataGridViewRow In DataGridView1.Rows
             ' CellPainting applies RowHeight again on every paint.
-            row.Height = CInt(RowHeight)
+            row.Height = RowHeight
         Next row
     End Sub
 
@@ -1352,7 +1352,7 @@ Public Class Form1
                 p = ping_concurrent_dictionary(key)
                 newstate = p.newstate
                 row = CInt(Int((nodecount - 1) / column_count))
-                col = CInt((nodecount - 1) Mod column_count)
+                col = (nodecount - 1) Mod column_count
                 If newstate = 997 Then
                     ' gray = not monitored
                     DataGridView1.Rows(row).Cells(col).Value = FormatTopLines(n.name, p.resolved_address, key) & "Not Monitored"
@@ -1395,8 +1395,8 @@ Public Class Form1
         ' http :// www.codeproject.com /Tips/506671/Setting-Row-Height-and Column-Width-at-Run-Time
         ' trap to force rowheight in gridview if user or win10 resets it
 
-        If (e.RowIndex <> -1 And RowHeight <> 0) Then DataGridView1.Rows(e.RowIndex).Height = CInt(RowHeight)
-        If (e.ColumnIndex <> -1 And ColWidth <> 0) Then DataGridView1.Columns(e.ColumnIndex).Width = CInt(ColWidth)
+        If (e.RowIndex <> -1 And RowHeight <> 0) Then DataGridView1.Rows(e.RowIndex).Height = RowHeight
+        If (e.ColumnIndex <> -1 And ColWidth <> 0) Then DataGridView1.Columns(e.ColumnIndex).Width = ColWidth
 
     End Sub
 
@@ -1500,7 +1500,7 @@ Public Class Form1
                 p = ping_concurrent_dictionary(ip_address)
                 nodecount = nodecount + 1
                 row = CInt(Int((nodecount - 1) / column_count))
-                col = CInt((nodecount - 1) Mod column_count)
+                col = (nodecount - 1) Mod column_count
 
                 If n.flash_counter > 0 Then ' flash state is enabled
                     n.flash_counter -= 1 'decrement flash repeat counter
