@@ -314,7 +314,7 @@ Public Class Form1
                                     n.page = page
                                     n.name = "!"
                                     n.ip_address = ip_address
-                                    n.UpWav = UpWav
+                                    n.up_wav = UpWav
                                     n.down_wav = DownWav
                                 Else
                                     n.ackstate = -1
@@ -323,7 +323,7 @@ Public Class Form1
                                     n.page = page
                                     n.name = "!"
                                     n.ip_address = ip_address
-                                    n.UpWav = UpWav
+                                    n.up_wav = UpWav
                                     n.down_wav = DownWav
                                 End If
                                 node_concurrent_dictionary(ip_address) = n
@@ -825,7 +825,7 @@ Public Class Form1
                                 ' down to up
 
                                 ' generate alerts
-                                If (node_status.node_control_bits And 2) = 0 Then up_wav_file = node_status.UpWav
+                                If (node_status.node_control_bits And 2) = 0 Then up_wav_file = node_status.up_wav
 
                                 ' email up alert
                                 If (node_status.node_control_bits And 8) = 0 Then
@@ -1613,7 +1613,7 @@ Public Class Form1
                                 node_status.page = page
                                 node_status.name = "!"
                                 node_status.delete_flag = False
-                                node_status.UpWav = UpWav
+                                node_status.up_wav = UpWav
                                 node_status.down_wav = DownWav
 
                                 new_nodes_flag = True
@@ -1744,7 +1744,7 @@ Public Class Form1
                     sw.Write(p.reply_address & ",")
                     sw.Write(p.up_retries.ToString & ",")
                     sw.Write(p.up_retry_counter & ",")
-                    sw.Write(n.UpWav & ",")
+                    sw.Write(n.up_wav & ",")
                     sw.Write(p.down_retries.ToString & ",")
                     sw.Write(p.down_retry_counter.ToString & ",")
                     sw.Write(n.down_wav & ",")
@@ -1792,7 +1792,7 @@ Public Class Form1
     Public Structure NodeInfo
         ' permanent record array containing current state of each node and changes in progress
         Dim ip_address As String
-        Dim UpWav As String
+        Dim up_wav As String
         Dim down_wav As String
         ''' <summary>
         ''' Last newstate reported, or -1, 997, 998 or 2000 as described in StatusTimer_Tick.
