@@ -1454,7 +1454,7 @@ Public Class Form1
         RedrawTable()
     End Sub
 
-    Private Sub ShowReplyAddressToolStripBtn_Click(sender As Object, e As EventArgs) Handles ShowResolvedAddressToolStripBtn.Click
+    Private Sub ShowResolvedAddressToolStripBtn_Click(sender As Object, e As EventArgs) Handles ShowResolvedAddressToolStripBtn.Click
         SaveSetting("nnmon", "User Preferences", "ShowReply", CStr(ShowResolvedAddressToolStripBtn.Checked))
         RedrawTable()
     End Sub
