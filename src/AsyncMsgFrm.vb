@@ -19,14 +19,14 @@ Public Class AsyncMsgFrm
         End If
     End Sub
     Private Sub AsyncMsgLst_KeyPress(sender As Object, e As KeyPressEventArgs) Handles AsyncMsgLst.KeyPress
-        Dim lvObj As Object
+        Dim item As Object
         Dim sb As New Text.StringBuilder()
         'copy
         If Asc(e.KeyChar) = 3 Then
             ' Ctrl+C arrives as KeyChar 3.
-            For Each lvObj In Me.AsyncMsgLst.SelectedItems
+            For Each item In Me.AsyncMsgLst.SelectedItems
                 ' DirectCast throws unless every item is a String.
-                sb.Append(DirectCast(lvObj, String))
+                sb.Append(DirectCast(item, String))
                 sb.Append(Environment.NewLine)
             Next
             ' Cleared first so an empty selection leaves no stale text, since SetText rejects an

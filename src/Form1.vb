@@ -380,7 +380,7 @@ Public Class Form1
         ' page was reset to 0 so the page numbers match those from the first pass.
         fs = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.Read)
         sr = New StreamReader(fs)
-        Dim x As String
+        Dim node_name As String
         Try
             Do Until sr.EndOfStream = True
                 s = Trim(sr.ReadLine)
@@ -389,11 +389,11 @@ Public Class Form1
                     Case "label" ' Label 365 278 20pt MS Sans Serif object "AP2" 180 center black=0 ! ! ! 0 0 1
                         LocalArgExtract(s, " ", local_arg, local_argn)
                         If LCase(local_arg(14)) = "object" Then
-                            x = QuoteStrip(local_arg(5))
-                            If Len(x) > 0 And x <> "!" Then
+                            node_name = QuoteStrip(local_arg(5))
+                            If Len(node_name) > 0 And node_name <> "!" Then
                                 ' CInt throws on a non-numeric object number. The first pass uses Val,
                                 ' which gives 0 instead.
-                                AddNameToNodeConcurrentDictionary(x, CInt(local_arg(13)), page)
+                                AddNameToNodeConcurrentDictionary(node_name, CInt(local_arg(13)), page)
                             End If
                         End If
                     Case "page"
@@ -754,7 +754,7 @@ Public Class Form1
         Dim nodecount As Integer = 0
         Dim new_row As DataRow
         ' Snapshot, so a refresh requested after this line is not cleared at the end of this pass.
-        Dim refresh_all_cell_colours1 As Boolean = refresh_all_cell_colours
+        Dim refresh_all_this_pass As Boolean = refresh_all_cell_colours
         ' Adds rows until columns x rows holds every key. 23 keys in 7 columns need 4 rows, 28
         ' cells.
         If new_nodes_flag Then
@@ -988,7 +988,7 @@ Public Class Form1
                 node_concurrent_dictionary(ip_address) = node_status
                 polling_dictionary(ip_address) = poll_status
             Next
-            If refresh_all_cell_colours1 Then refresh_all_cell_colours = False
+            If refresh_all_this_pass Then refresh_all_cell_colours = False
 
             ' if we didn't fill a full row, then blank out the rest
             If col < column_count - 1 Then
@@ -1156,12 +1156,12 @@ Public Class Form1
             ' any file of that name. the_date moves to today even if the move fails.
             If rolloverlogfile Then
                 rolloverlogfile = False
-                Dim ff As String = IO.Path.Combine(IO.Path.GetDirectoryName(Module1.logfile), Path.GetFileNameWithoutExtension(logfile) & "-" & the_date.Replace("/", "-") & IO.Path.GetExtension(logfile))
+                Dim old_logfile As String = IO.Path.Combine(IO.Path.GetDirectoryName(Module1.logfile), Path.GetFileNameWithoutExtension(logfile) & "-" & the_date.Replace("/", "-") & IO.Path.GetExtension(logfile))
                 the_date = CStr(Date.Today)         ' roll over to new day
                 Try ' rollover old logile
-                    My.Computer.FileSystem.MoveFile(logfile, ff, True)
+                    My.Computer.FileSystem.MoveFile(logfile, old_logfile, True)
                 Catch
-                    AsyncMsgbox("Failed to rollover log file to " & ff, FormStartPosition.CenterScreen, True)
+                    AsyncMsgbox("Failed to rollover log file to " & old_logfile, FormStartPosition.CenterScreen, True)
                 End Try
             End If
             Try
@@ -1296,7 +1296,7 @@ Public Class Form1
     ''' with RedrawTable or leave the cells to the next status pass.
     ''' </summary>
     Private Sub InitTable()
-        Dim n, c As Integer
+        Dim col, row As Integer
         table = New DataTable
 
         node_count = node_concurrent_dictionary.Count
@@ -1322,17 +1322,17 @@ Public Class Form1
         DataGridView1.DataSource = table
         DataGridView1.DefaultCellStyle.WrapMode = DataGridViewTriState.True
         DataGridView1.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.None
-        n = 0
-        c = 0
+        col = 0
+        row = 0
         For i As Integer = 1 To node_count
-            DataGridView1.Rows(c).Cells(n).Value = vbCrLf & vbCrLf & vbCrLf
-            n += 1
-            If n = column_count Then n = 0 : c += 1   ' increment column and row # and wrap round
+            DataGridView1.Rows(row).Cells(col).Value = vbCrLf & vbCrLf & vbCrLf
+            col += 1
+            If col = column_count Then col = 0 : row += 1   ' increment column and row # and wrap round
         Next
-        For Each row As DataGridViewRow In DataGridView1.Rows
+        For Each grid_row As DataGridViewRow In DataGridView1.Rows
             ' CellPainting applies RowHeight again on every paint.
-            row.Height = RowHeight
-        Next row
+            grid_row.Height = RowHeight
+        Next grid_row
     End Sub
 
     ''' <summary>
@@ -1678,7 +1678,7 @@ Public Class Form1
         page = 0
         fs = New FileStream(file_name, FileMode.Open, FileAccess.Read, FileShare.Read)
         sr = New StreamReader(fs)
-        Dim x As String
+        Dim node_name As String
         Try
             Do Until sr.EndOfStream = True
                 s = Trim(sr.ReadLine)
@@ -1687,9 +1687,9 @@ Public Class Form1
                     Case "label" ' Label 365 278 20pt MS Sans Serif object "AP2" 180 center black=0 ! ! ! 0 0 1
                         LocalArgExtract(s, " ", local_arg, local_argn)
                         If LCase(local_arg(14)) = "object" Then
-                            x = QuoteStrip(local_arg(5))
-                            If Len(x) > 0 And x <> "!" Then
-                                AddNameToNodeConcurrentDictionary(x, CInt(local_arg(13)), page)
+                            node_name = QuoteStrip(local_arg(5))
+                            If Len(node_name) > 0 And node_name <> "!" Then
+                                AddNameToNodeConcurrentDictionary(node_name, CInt(local_arg(13)), page)
                             End If
                         End If
                     Case "page"
@@ -1728,9 +1728,9 @@ Public Class Form1
             Dim n As NodeInfo
             Dim p As ping_struct
             Dim poll_rec As poll_struct
-            Dim S As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\" + [file]
+            Dim dump_file As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\" + [file]
 
-            Using fs As New FileStream(S, FileMode.Append, FileAccess.Write),
+            Using fs As New FileStream(dump_file, FileMode.Append, FileAccess.Write),
                 sw As New StreamWriter(fs, Encoding.Default)
 
                 sw.WriteLine(title)
