@@ -173,7 +173,7 @@ Public Class Form1
         If runflag Then
             ' The run argument starts polling at once. StatusTimer is started by the first ping
             ' tick that launches a thread.
-            PingTimer.Enabled = Enabled
+            PingTimer.Enabled = True
             RunToolStripButton1.Image = ImageList1.Images(0)
             RunToolStripButton1.ToolTipText = "Stop"
             Logg("Running.")
